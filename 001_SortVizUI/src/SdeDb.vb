@@ -125,7 +125,7 @@ Public Class SdeDb
         pCursor = pTable.Search(pQFilter, recycling)
 
         ' Only the filter is released here, after Search has used it.
-        Marshal.ReleaseComObject(pQFilter)
+        If Marshal.IsComObject(pQFilter) Then Marshal.ReleaseComObject(pQFilter)
 
         Return pCursor
     End Function
@@ -166,7 +166,7 @@ Public Class SdeDb
             For i As Integer = 0 To codedDomain.CodeCount - 1
                 domains.Add(DomainName & codedDomain.Value(i), codedDomain.Name(i))
             Next
-            Marshal.ReleaseComObject(codedDomain)
+            If Marshal.IsComObject(codedDomain) Then Marshal.ReleaseComObject(codedDomain)
         End If
         If domains.ContainsKey(DomainName & value) Then
             Return domains.Item(DomainName & value)
@@ -254,12 +254,12 @@ Public Class SdeDb
             End Try
         End If
         If Not (aoInitialize Is Nothing) Then
-            Marshal.ReleaseComObject(aoInitialize)
+            If Marshal.IsComObject(aoInitialize) Then Marshal.ReleaseComObject(aoInitialize)
             aoInitialize = Nothing
         End If
         If Not (featureWorkspace Is Nothing) Then
             ' The workspace is released even when it came from the dataset passed to New.
-            Marshal.ReleaseComObject(featureWorkspace)
+            If Marshal.IsComObject(featureWorkspace) Then Marshal.ReleaseComObject(featureWorkspace)
             featureWorkspace = Nothing
         End If
     End Sub

@@ -373,10 +373,10 @@ Public Class frmSDSS
             End If
             common.MsgErr(My.Resources.labels.sMsgException & ex.ToString)
         Finally
-            If Not pTable Is Nothing Then
+            If Not pTable Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pTable) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(pTable)
             End If
-            If Not rowsInfoTable Is Nothing Then
+            If Not rowsInfoTable Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(rowsInfoTable) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(rowsInfoTable)
             End If
         End Try
@@ -398,7 +398,7 @@ Public Class frmSDSS
             If fieldSawIdx > -1 Then tableRow.Value(fieldSawIdx) = row.Item("_saw_")
             If fieldTopIdx > -1 Then tableRow.Value(fieldTopIdx) = row.Item("_top_")
             tableRow.Store()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(tableRow)
+            If System.Runtime.InteropServices.Marshal.IsComObject(tableRow) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(tableRow)
         Next
     End Function
 
@@ -696,10 +696,10 @@ Public Class frmSDSS
         Catch ex As Exception
             common.MsgErr(My.Resources.labels.sMsgException & ex.ToString)
         Finally
-            If Not CurrentTable Is Nothing Then
+            If Not CurrentTable Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(CurrentTable) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(CurrentTable)
             End If
-            If Not rowsInfoTable Is Nothing Then
+            If Not rowsInfoTable Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(rowsInfoTable) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(rowsInfoTable)
             End If
         End Try

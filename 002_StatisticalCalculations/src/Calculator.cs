@@ -96,9 +96,8 @@ namespace StatisticalCalculations
                 }
                 decimal total_s = Ranks.Sum(x => x.s);
                 // Coefficient of the form 12*S / (m^2 * n * (n^2 - 1)), with m rows and n
-                // criteria. The integer product in the denominator can overflow int for large
-                // tables.
-                w = 12 * total_s / (original_cell_count * original_cell_count * classified_cell_count * ((classified_cell_count * classified_cell_count) - 1));
+                // criteria.
+                w = 12 * total_s / ((decimal)original_cell_count * original_cell_count * classified_cell_count * ((classified_cell_count * classified_cell_count) - 1));
                 w = DefaultRound(w);
             }
         }

@@ -1,0 +1,73 @@
+Imports System.IO
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Geodatabase
+
+Public Class SdeDbTests
+
+    ''' <summary>A new folder holding name.csv with these lines.</summary>
+    Friend Shared Function CsvFolder(ByVal name As String, ParamArray lines As String()) As String
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        File.WriteAllLines(Path.Combine(folder, name & ".csv"), lines)
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub GetTableName_joins_database_owner_and_table()
+        Assert.Equal("PARCELS", SdeDb.GetTableName("PARCELS", "", ""))
+        Assert.Equal("GIS.PARCELS", SdeDb.GetTableName("PARCELS", "GIS.", Nothing))
+        Assert.Equal("SDE.PARCELS", SdeDb.GetTableName("PARCELS", Nothing, "SDE"))
+        Assert.Equal("SDE.GIS.PARCELS", SdeDb.GetTableName("PARCELS", "GIS.", "SDE"))
+    End Sub
+
+    <Fact>
+    Public Sub A_saved_edit_is_written_back_and_an_aborted_one_leaves_the_rows_as_they_were()
+        Dim folder = CsvFolder("parcels", "name,area", "a,10", "b,20")
+        Dim table As ITable = New Workspace(folder).OpenTable("parcels")
+        Dim area = table.FindField("area")
+
+        Using db As New SdeDb(CType(table, IDataset))
+            db.StartEditing()
+            Dim row = table.GetRow(2)
+            row.Value(area) = 25.5
+            row.Store()
+            db.StopEditing(True)
+        End Using
+        Assert.Equal({"name,area", "a,10", "b,25.5"}, File.ReadAllLines(Path.Combine(folder, "parcels.csv")))
+
+        Dim db2 As New SdeDb(CType(table, IDataset))
+        db2.StartEditing()
+        Dim row2 = table.GetRow(1)
+        row2.Value(area) = 99
+        row2.Store()
+        db2.AbortEditOperation()
+        db2.StopEditing(True)
+        Assert.Equal(10.0, table.GetRow(1).Value(area))
+        Assert.Equal("a,10", File.ReadAllLines(Path.Combine(folder, "parcels.csv"))(1))
+    End Sub
+
+    <Fact>
+    Public Sub The_connection_constructor_throws_without_a_licence()
+        Dim ex = Assert.Throws(Of ApplicationException)(Function() New SdeDb("sde:5151", "gis", "pw", "SDE", "SDE.DEFAULT"))
+        Assert.Equal("License is not available.", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub ArcMapEditing_keeps_at_most_one_operation_open()
+        Dim workspace As New Workspace(CsvFolder("t", "x", "1"))
+        workspace.OpenTable("t")
+        Dim editor As New Editor()
+        editor.StartEditing(workspace)
+        Using editing As New ArcMapEditing(editor)
+            Assert.True(editing.IsEditting)
+            editing.StartOperation()
+            editing.StartOperation()
+            editing.StopOperation("first")
+            editing.StopOperation("again")
+            editing.AbortOperation()
+        End Using
+        editor.StopEditing(False)
+        Assert.Equal(esriEditState.esriStateNotEditing, editor.EditState)
+    End Sub
+
+End Class
