@@ -2,6 +2,7 @@ Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ADF.CATIDs
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.esriSystem
 Imports System.Runtime.InteropServices
 Imports System.Resources
 
@@ -85,5 +86,15 @@ Public NotInheritable Class Registration
     End Sub
 
     Public Overrides Sub OnClick()
+        ' The same check as SdeDb's: the Standard licence must be available before Initialize.
+        Dim productCode As esriLicenseProductCode = esriLicenseProductCode.esriLicenseProductCodeStandard
+        Dim aoInitialize As IAoInitialize = New AoInitializeClass
+        If aoInitialize.IsProductCodeAvailable(productCode) = esriLicenseStatus.esriLicenseAvailable Then
+            aoInitialize.Initialize(productCode)
+            frmSDSS.Licensed = True
+            common.MsgInfo(My.Resources.labels.sMsgLicenceOk)
+        Else
+            common.MsgErr(My.Resources.labels.sMsgLicenceFailed)
+        End If
     End Sub
 End Class

@@ -2,12 +2,56 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ADF
 Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.ADF.CATIDs
+Imports ESRI.ArcGIS.ArcMapUI
+Imports System.Runtime.InteropServices
 Imports System.Globalization
 Imports System.Threading
 Imports SortViz.UI.common
 Imports SortViz.UI.My.Resources
 
+<ComClass(SDSSCommand.ClassId, SDSSCommand.InterfaceId, SDSSCommand.EventsId), _
+ ProgId("ArcGISMCSDSS.SDSSCommand")> _
 Public NotInheritable Class SDSSCommand : Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
+
+#Region "COM GUIDs"
+    ''' <summary>
+    ''' SDSSToolbar adds this command, and doLocalizeApp finds it, by this ClassId.
+    ''' </summary>
+    Public Const ClassId As String = "6202ec28-ff05-4711-8437-a25925457183"
+    Public Const InterfaceId As String = "1ad64b89-9ae9-431c-afed-e5f226d87fae"
+    Public Const EventsId As String = "0875bd63-a7ed-4a75-910b-b49c20e9b056"
+#End Region
+
+#Region "COM Registration Function(s)"
+    <ComRegisterFunction(), ComVisible(False)> _
+    Public Shared Sub RegisterFunction(ByVal registerType As Type)
+        ' Required for ArcGIS Component Category Registrar support
+        ArcGISCategoryRegistration(registerType)
+
+    End Sub
+
+    <ComUnregisterFunction(), ComVisible(False)> _
+    Public Shared Sub UnregisterFunction(ByVal registerType As Type)
+        ' Required for ArcGIS Component Category Registrar support
+        ArcGISCategoryUnregistration(registerType)
+
+    End Sub
+
+#Region "ArcGIS Component Category Registrar generated code"
+    Private Shared Sub ArcGISCategoryRegistration(ByVal registerType As Type)
+        Dim regKey As String = String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", registerType.GUID)
+        MxCommands.Register(regKey)
+
+    End Sub
+    Private Shared Sub ArcGISCategoryUnregistration(ByVal registerType As Type)
+        Dim regKey As String = String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", registerType.GUID)
+        MxCommands.Unregister(regKey)
+
+    End Sub
+
+#End Region
+#End Region
 
     Private Shared m_application As IApplication
 
@@ -42,6 +86,7 @@ Public NotInheritable Class SDSSCommand : Inherits ESRI.ArcGIS.ADF.BaseClasses.B
             Dim cultureInfo As CultureInfo = New CultureInfo(locale)
             ' Change language
             System.Threading.Thread.CurrentThread.CurrentUICulture = cultureInfo
+            common.SetValue(locale)
 
             Dim uid As UID = New UID
             Dim rm As System.Resources.ResourceManager
@@ -112,6 +157,9 @@ Public NotInheritable Class SDSSCommand : Inherits ESRI.ArcGIS.ADF.BaseClasses.B
     End Sub
 
     Public Overrides Sub OnClick()
+        Dim form As New frmSDSS
+        form.mMap = CType(m_application.Document, IMxDocument).FocusMap
+        form.Show()
     End Sub
     Overrides ReadOnly Property Enabled() As Boolean
         Get

@@ -23,10 +23,6 @@ Namespace SystemUI
         Sub GetItemInfo(ByVal pos As Integer, ByVal itemDef As IItemDef)
     End Interface
 
-    Public Interface IToolBarDef
-        Inherits IMenuDef
-    End Interface
-
 End Namespace
 
 Namespace Framework
@@ -161,7 +157,7 @@ Namespace ADF.BaseClasses
 
     ''' <summary>What BaseMenu and BaseToolbar share: their items, each starting a group or not.</summary>
     Public MustInherit Class BaseCommandBar
-        Implements SystemUI.IToolBarDef
+        Implements SystemUI.IMenuDef
         Private ReadOnly items As New List(Of ItemDef)
         Private newGroup As Boolean
         Public MustOverride ReadOnly Property Caption As String Implements SystemUI.IMenuDef.Caption
