@@ -407,6 +407,7 @@ Public Class frmSDSS
         cboTopField.Items.Clear()
         DataSet2.Clear()
         txtWeigthSum.Text = ""
+        txtSelectionCount.Text = ""
     End Sub
 
     Private Sub cboLayers_SelectedIndexChanged(ByVal sender As System.Object, _
@@ -580,12 +581,12 @@ Public Class frmSDSS
 
             Dim weight_Sum As Single = 0
             Dim wSingle As Single
-            Dim currentRow As Integer
 
-            For currentRow = 0 To Me.dgvParams.RowCount - 2 ' without last empty row
-                If Not ((Me.dgvParams.Item(0, currentRow).Value And _
-                         Not DBNull.Value.Equals(Me.dgvParams.Item(3, currentRow).Value) AndAlso _
-                         Single.TryParse(CStr(Me.dgvParams.Item(3, currentRow).Value), wSingle))) Then Continue For
+            ' The rows as the grid shows them, read from its data view: use is column 0, weight column 3.
+            For Each rowView As DataRowView In dtConfigParams.DefaultView
+                If Not ((rowView(0) And _
+                         Not DBNull.Value.Equals(rowView(3)) AndAlso _
+                         Single.TryParse(CStr(rowView(3)), wSingle))) Then Continue For
                 weight_Sum += wSingle
             Next
 
@@ -616,6 +617,8 @@ Public Class frmSDSS
                                        ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvParams.UserAddedRow
 
         'this is the Control column was added to the datagrid 
+        ' Mono also raises this when the grid first makes its new row current, before any row is added.
+        If Me.dgvParams.Rows.Count < 2 Then Exit Sub
         Me.dgvParams.Rows(Me.dgvParams.Rows.Count - 2).Cells(0).Value = True
     End Sub
 
