@@ -84,6 +84,11 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub About_shows_the_about_text()
+        Assert.Equal({labels.ResourceManager.GetString("About_message")}, Answering(Sub() Menu(2).PerformClick()))
+    End Sub
+
+    <Fact>
     Public Sub Once_licensed_the_command_opens_the_form_on_the_maps_layers()
         frmSDSS.Licensed = True
         ArcMap.Host.RefreshItems()

@@ -47,6 +47,28 @@ Public Class SdeDbTests
     End Sub
 
     <Fact>
+    Public Sub A_wrapped_dataset_opens_the_tables_of_its_workspace_and_searches_them()
+        Dim dataset = CType(New Workspace(CsvFolder("parcels", "name,area", "a,10", "b,20", "c,30")).OpenTable("parcels"), IDataset)
+        Using db As New SdeDb(dataset)
+            Assert.Same(dataset, db.OpenTable("parcels", ""))
+            Assert.Same(dataset, db.OpenFeatureClass("parcels"))
+            Dim cursor = SdeDb.DoSearch(db.OpenTable("parcels", ""), "area > 15", True)
+            Assert.Equal("b", cursor.NextRow().Value(1))
+            Assert.Equal("c", cursor.NextRow().Value(1))
+            Assert.Null(cursor.NextRow())
+            Assert.Null(db.GetCodedValueDomain("zoning"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FillList_interleaves_the_empty_registration_settings_with_numbers()
+        Dim list = common.FillList("", "")
+        Assert.Equal(7, list.Count)
+        Assert.Equal({"", "", ""}, {list(1), list(3), list(5)})
+        Assert.All({list(0), list(2), list(4), list(6)}, Sub(n) Assert.InRange(CInt(n), 1, 999))
+    End Sub
+
+    <Fact>
     Public Sub The_connection_constructor_throws_without_a_licence()
         Dim ex = Assert.Throws(Of ApplicationException)(Function() New SdeDb("sde:5151", "gis", "pw", "SDE", "SDE.DEFAULT"))
         Assert.Equal("License is not available.", ex.Message)
