@@ -38,7 +38,6 @@ Namespace Carto
     End Interface
 
     Public Interface IMap
-        Property Name As String
         ReadOnly Property LayerCount As Integer
         ReadOnly Property Layer(ByVal Index As Integer) As ILayer
         Sub AddLayer(ByVal Layer As ILayer)
@@ -48,7 +47,6 @@ Namespace Carto
         Implements IMap, IStandaloneTableCollection
         Private ReadOnly layers As New List(Of ILayer)
         Private ReadOnly tables As New List(Of IStandaloneTable)
-        Public Property Name As String = "Layers" Implements IMap.Name
         Public ReadOnly Property LayerCount As Integer Implements IMap.LayerCount
             Get
                 Return layers.Count

@@ -252,9 +252,9 @@ Namespace Geodatabase
             Data.PrimaryKey = {oidColumn}
             Dim header As String() = lines(0).Split(","c)
             For c As Integer = 0 To header.Length - 1
-                Dim d As Double
-                Dim numeric = cells.All(Function(r) c >= r.Length OrElse r(c).Length = 0 OrElse _
-                                            Double.TryParse(r(c), NumberStyles.Float, CultureInfo.InvariantCulture, d))
+                Dim col = c, d As Double
+                Dim numeric = cells.All(Function(r) col >= r.Length OrElse r(col).Length = 0 OrElse _
+                                            Double.TryParse(r(col), NumberStyles.Float, CultureInfo.InvariantCulture, d))
                 Data.Columns.Add(header(c).Trim(), If(numeric, GetType(Double), GetType(String)))
             Next
             For Each r In cells
