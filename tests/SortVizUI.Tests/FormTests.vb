@@ -53,10 +53,7 @@ Public Class FormTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        frmSDSS.Licensed = False
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
+        CloseAll()
     End Sub
 
     ''' <summary>A criteria row as the user fills it in the grid: use, field, min (0) or max (1), then the weight.</summary>

@@ -14,10 +14,7 @@ Public Class HostTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        frmSDSS.Licensed = False
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
+        CloseAll()
     End Sub
 
     Private Function Menu(ByVal ParamArray path As Integer()) As ToolStripItem

@@ -33,4 +33,12 @@ Friend Module Ui
         Return messages
     End Function
 
+    ''' <summary>After a test: takes the licence flag back and closes every window it left open.</summary>
+    Friend Sub CloseAll()
+        frmSDSS.Licensed = False
+        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+        Next
+    End Sub
+
 End Module
