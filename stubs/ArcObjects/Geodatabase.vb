@@ -330,6 +330,37 @@ Namespace Geodatabase
     End Class
 
     ''' <summary>A folder of CSV tables, with one edit session and one edit operation at a time.</summary>
+    ''' <summary>A coded value domain read from name.domain.csv: a header, then one code,description line a code.</summary>
+    Public Class CodedValueDomain
+        Implements IDomain, ICodedValueDomain
+        Private ReadOnly m_name As String
+        Private ReadOnly codes As List(Of String())
+        Friend Sub New(ByVal name As String, ByVal file As String)
+            m_name = name
+            codes = System.IO.File.ReadAllLines(file).Skip(1).Where(Function(l) l.Length > 0).Select(Function(l) l.Split(","c)).ToList()
+        End Sub
+        Public ReadOnly Property Name As String Implements IDomain.Name
+            Get
+                Return m_name
+            End Get
+        End Property
+        Public ReadOnly Property CodeCount As Integer Implements ICodedValueDomain.CodeCount
+            Get
+                Return codes.Count
+            End Get
+        End Property
+        Public ReadOnly Property Name(ByVal Index As Integer) As String Implements ICodedValueDomain.Name
+            Get
+                Return codes(Index)(1)
+            End Get
+        End Property
+        Public ReadOnly Property Value(ByVal Index As Integer) As Object Implements ICodedValueDomain.Value
+            Get
+                Return codes(Index)(0)
+            End Get
+        End Property
+    End Class
+
     Public Class Workspace
         Implements IWorkspace, IFeatureWorkspace, IWorkspaceEdit, IWorkspaceDomains
         Private ReadOnly folder As String
@@ -354,7 +385,8 @@ Namespace Geodatabase
         End Function
         Public ReadOnly Property DomainByName(ByVal Name As String) As IDomain Implements IWorkspaceDomains.DomainByName
             Get
-                Return Nothing ' a folder of CSV files holds no domains
+                Dim file = Path.Combine(folder, Name & ".domain.csv")
+                Return If(System.IO.File.Exists(file), New CodedValueDomain(Name, file), Nothing)
             End Get
         End Property
 

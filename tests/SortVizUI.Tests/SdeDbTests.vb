@@ -48,7 +48,9 @@ Public Class SdeDbTests
 
     <Fact>
     Public Sub A_wrapped_dataset_opens_the_tables_of_its_workspace_and_searches_them()
-        Dim dataset = CType(New Workspace(CsvFolder("parcels", "name,area", "a,10", "b,20", "c,30")).OpenTable("parcels"), IDataset)
+        Dim folder = CsvFolder("parcels", "name,area", "a,10", "b,20", "c,30")
+        File.WriteAllLines(Path.Combine(folder, "zoning.domain.csv"), {"code,name", "R,Residential", "C,Commercial", "I,Industrial"})
+        Dim dataset = CType(New Workspace(folder).OpenTable("parcels"), IDataset)
         Using db As New SdeDb(dataset)
             Assert.Same(dataset, db.OpenTable("parcels", ""))
             Assert.Same(dataset, db.OpenFeatureClass("parcels"))
@@ -56,7 +58,11 @@ Public Class SdeDbTests
             Assert.Equal("b", cursor.NextRow().Value(1))
             Assert.Equal("c", cursor.NextRow().Value(1))
             Assert.Null(cursor.NextRow())
-            Assert.Null(db.GetCodedValueDomain("zoning"))
+            Dim zoning = CType(db.GetCodedValueDomain("zoning"), ICodedValueDomain)
+            Assert.Equal(3, zoning.CodeCount)
+            Assert.Equal({"R", "C", "I"}, Enumerable.Range(0, 3).Select(Function(i) CStr(zoning.Value(i))))
+            Assert.Equal({"Residential", "Commercial", "Industrial"}, Enumerable.Range(0, 3).Select(Function(i) zoning.Name(i)))
+            Assert.Null(db.GetCodedValueDomain("nosuch"))
         End Using
     End Sub
 
