@@ -350,23 +350,23 @@ Partial Class frmSDSS
         'dataGridViewTextBoxColumn1
         '
         Me.dataGridViewTextBoxColumn1.DataPropertyName = "field"
-        Me.dataGridViewTextBoxColumn1.DataSource = Me.DataSet2
-        Me.dataGridViewTextBoxColumn1.DisplayMember = "fields.name"
+        Me.dataGridViewTextBoxColumn1.DataSource = Me.dtFields
+        Me.dataGridViewTextBoxColumn1.DisplayMember = "name"
         resources.ApplyResources(Me.dataGridViewTextBoxColumn1, "dataGridViewTextBoxColumn1")
         Me.dataGridViewTextBoxColumn1.Name = "dataGridViewTextBoxColumn1"
         Me.dataGridViewTextBoxColumn1.Resizable = System.Windows.Forms.DataGridViewTriState.[True]
         Me.dataGridViewTextBoxColumn1.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
-        Me.dataGridViewTextBoxColumn1.ValueMember = "fields.index"
+        Me.dataGridViewTextBoxColumn1.ValueMember = "index"
         '
         'dataGridViewComboBoxColumn1
         '
         Me.dataGridViewComboBoxColumn1.DataPropertyName = "minMax"
-        Me.dataGridViewComboBoxColumn1.DataSource = Me.dsSystem
-        Me.dataGridViewComboBoxColumn1.DisplayMember = "minMax.label"
+        Me.dataGridViewComboBoxColumn1.DataSource = Me.dtMinMax
+        Me.dataGridViewComboBoxColumn1.DisplayMember = "label"
         resources.ApplyResources(Me.dataGridViewComboBoxColumn1, "dataGridViewComboBoxColumn1")
         Me.dataGridViewComboBoxColumn1.Name = "dataGridViewComboBoxColumn1"
         Me.dataGridViewComboBoxColumn1.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
-        Me.dataGridViewComboBoxColumn1.ValueMember = "minMax.value"
+        Me.dataGridViewComboBoxColumn1.ValueMember = "value"
         '
         'dataGridViewTextBoxColumn2
         '

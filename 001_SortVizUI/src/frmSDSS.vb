@@ -11,6 +11,7 @@ Public Class frmSDSS
 
     Private dicWeightsi As Dictionary(Of Integer, Single)
     Private dicMaxMini As Dictionary(Of Integer, Single)
+    Private WithEvents cboEditing As ComboBox
 
     Public mMap As IMap
 
@@ -609,7 +610,9 @@ Public Class frmSDSS
                                     ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvParams.DataError
 
         Dim errmsg = e.ToString
-
+        ' Mono reads a combo box cell's shown name or label as its value and fails: the cell keeps the
+        ' value it has and leaves the edit.
+        If cboEditing IsNot Nothing AndAlso cboEditing.Visible Then dgvParams.CancelEdit()
     End Sub
 
 
@@ -622,7 +625,69 @@ Public Class frmSDSS
         Me.dgvParams.Rows(Me.dgvParams.Rows.Count - 2).Cells(0).Value = True
     End Sub
 
+    Private Sub dgvParams_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles dgvParams.MouseDown
+
+        ' Mono's grid, once in its new row, adds rows to the table of its own accord, several and left
+        ' unfinished: a click in the new row finds one used criteria row there instead.
+        If dgvParams.NewRowIndex >= 0 AndAlso dgvParams.HitTest(e.X, e.Y).RowIndex = dgvParams.NewRowIndex Then AddUsedRow()
+    End Sub
+
+    Private Sub dgvParams_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvParams.CurrentCellChanged
+
+        ' The same for a key that moves from the last criteria row into the new row (with no criteria
+        ' row the grid is only being set up).
+        If dgvParams.CurrentCell Is Nothing OrElse dgvParams.CurrentCell.RowIndex <> dgvParams.NewRowIndex OrElse _
+           dgvParams.NewRowIndex = 0 Then Exit Sub
+        Dim column As Integer = dgvParams.CurrentCell.ColumnIndex
+        AddUsedRow()
+        dgvParams.CurrentCell = dgvParams.Rows(dgvParams.NewRowIndex - 1).Cells(column)
+    End Sub
+
+    Private Sub AddUsedRow()
+        Dim dr As DataRow = dtConfigParams.NewRow()
+        dr(colUseParameter) = True
+        dtConfigParams.Rows.Add(dr)
+    End Sub
+
+    Private Sub dtConfigParams_RowChanging(ByVal sender As Object, ByVal e As System.Data.DataRowChangeEventArgs) Handles dtConfigParams.RowChanging, dtConfigParams.RowDeleting
+
+        ' While a row comes or goes the new row is taken away: Mono's grid would move into it meanwhile.
+        If e.Action = DataRowAction.Add OrElse e.Action = DataRowAction.Delete Then dgvParams.AllowUserToAddRows = False
+    End Sub
+
+    Private Sub dtConfigParams_RowChanged(ByVal sender As Object, ByVal e As System.Data.DataRowChangeEventArgs) Handles dtConfigParams.RowChanged
+        If e.Action = DataRowAction.Add Then dgvParams.AllowUserToAddRows = True
+    End Sub
+
+    Private Sub dgvParams_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles dgvParams.CellFormatting
+
+        ' Mono shows a combo cell's value itself: show the field's name or the min/max label.
+        Dim column = TryCast(dgvParams.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
+        If column Is Nothing OrElse e.Value Is Nothing Then Exit Sub
+        For Each item As DataRow In CType(column.DataSource, DataTable).Rows
+            If item(column.ValueMember).Equals(e.Value) Then
+                e.Value = item(column.DisplayMember)
+                e.FormattingApplied = True
+            End If
+        Next
+    End Sub
+
+    Private Sub dgvParams_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvParams.EditingControlShowing
+
+        ' The combo box opens on the cell's own item: Mono leaves it on its list's current one.
+        cboEditing = TryCast(e.Control, ComboBox)
+        If cboEditing IsNot Nothing Then cboEditing.SelectedValue = dgvParams.CurrentCell.Value
+    End Sub
+
+    Private Sub cboEditing_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEditing.SelectionChangeCommitted
+
+        ' Mono would parse the chosen name or label as the cell's value: store the item's value instead.
+        dgvParams.CurrentCell.Value = cboEditing.SelectedValue
+        dgvParams.CancelEdit()
+    End Sub
+
     Private Sub dtConfigParams_RowDeleted(ByVal sender As System.Object, ByVal e As System.Data.DataRowChangeEventArgs) Handles dtConfigParams.RowDeleted
+        Me.dgvParams.AllowUserToAddRows = True
         Me.ComputeWeight()
     End Sub
 

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports SortViz.UI.My.Resources
 
 Public Class FormTests
@@ -95,12 +96,64 @@ Public Class FormTests
         Assert.True(form.IsDisposed)
     End Sub
 
+    ''' <summary>Clicks a cell of the criteria grid's new row, as the mouse does.</summary>
+    Private Sub ClickNewRow(ByVal column As Integer)
+        Dim cell = form.dgvParams.GetCellDisplayRectangle(column, form.dgvParams.NewRowIndex, False)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(form.dgvParams, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0)})
+    End Sub
+
+    ''' <summary>Opens the combo box of a cell of the last criteria row and picks the item that shows text, as a click in its list does.</summary>
+    Private Sub Choose(ByVal column As Integer, ByVal text As String)
+        form.dgvParams.CurrentCell = form.dgvParams.Rows(form.dgvParams.NewRowIndex - 1).Cells(column)
+        form.dgvParams.BeginEdit(True)
+        Dim combo = CType(form.dgvParams.EditingControl, ComboBox)
+        combo.SelectedIndex = combo.FindStringExact(text)
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(combo, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub Each_click_in_the_new_row_adds_one_used_criteria_row()
+        Open("homes.csv")
+        ChooseResultFields()
+        For Each count In {1, 2}
+            ClickNewRow(1)
+            Application.DoEvents()
+            Assert.Equal(count, form.dtConfigParams.Rows.Count)
+            Assert.Equal(count + 1, form.dgvParams.Rows.Count)
+            Assert.True(CBool(form.dtConfigParams.Rows(count - 1)("naudoti")))
+        Next
+        ' So does moving into the new row from the last criteria row, as Enter or Tab does.
+        form.dgvParams.CurrentCell = form.dgvParams.Rows(form.dgvParams.NewRowIndex).Cells(3)
+        Assert.Equal(3, form.dtConfigParams.Rows.Count)
+        Assert.Equal({2, 3}, {form.dgvParams.CurrentCellAddress.Y, form.dgvParams.NewRowIndex})
+    End Sub
+
+    <Fact>
+    Public Sub A_field_and_min_or_max_chosen_by_name_and_label_are_stored_as_index_and_value()
+        Open("homes.csv")
+        ChooseResultFields()
+        ClickNewRow(1)
+        Choose(1, "area")
+        Choose(2, "max")
+        Dim row = form.dtConfigParams.Rows(0)
+        Assert.Equal(form.dtFields.Select("name = 'area'")(0)("index"), row("field"))
+        Assert.Equal(1, row("minMax"))
+        Assert.Equal({"area", "max"}, {form.dgvParams.Rows(0).Cells(1).FormattedValue, form.dgvParams.Rows(0).Cells(2).FormattedValue})
+
+        ' A combo box left with no item picked leaves the edit, and the cell keeps its value.
+        form.dgvParams.CurrentCell = form.dgvParams.Rows(0).Cells(1)
+        form.dgvParams.BeginEdit(True)
+        form.dgvParams.EndEdit()
+        Assert.False(form.dgvParams.IsCurrentCellInEditMode)
+        Assert.Equal(form.dtFields.Select("name = 'area'")(0)("index"), row("field"))
+    End Sub
+
     <Fact>
     Public Sub The_weight_sum_follows_each_change_and_each_deleted_row()
         Open("homes.csv")
         AddCriterion("price", 0, 0.25)
         AddCriterion("area", 1, 0.5)
-        Console.WriteLine("DBG rows " & form.dgvParams.RowCount & " new " & form.dgvParams.NewRowIndex & " allow " & form.dgvParams.AllowUserToAddRows & " " & form.dgvParams.Enabled & " " & Convert.ToString(form.dgvParams.Item(3, 1).Value) & "|" & Convert.ToString(form.dgvParams.Item(1, 1).Value))
         Assert.Equal(0.75, CDbl(form.txtWeigthSum.Text), 5)
         form.dtConfigParams.Rows(0)("weight") = 0.3
         Assert.Equal(0.8, CDbl(form.txtWeigthSum.Text), 5)
