@@ -160,11 +160,13 @@ Public Class SdeDb
     End Function
     Friend Function GetDomainValue(ByVal DomainName As String, ByVal value As Object) As String
         ' Checks the cache first. The domain is read only if this name and value pair is absent,
-        ' and then all its codes are cached at once.
+        ' and then all its codes are cached at once (anew for a value with no code). A missing or
+        ' uncoded domain caches nothing.
         If Not domains.ContainsKey(DomainName & value) Then
             Dim codedDomain As ICodedValueDomain = TryCast(GetCodedValueDomain(DomainName), ICodedValueDomain)
+            If codedDomain Is Nothing Then Return value.ToString
             For i As Integer = 0 To codedDomain.CodeCount - 1
-                domains.Add(DomainName & codedDomain.Value(i), codedDomain.Name(i))
+                domains(DomainName & codedDomain.Value(i)) = codedDomain.Name(i)
             Next
             If Marshal.IsComObject(codedDomain) Then Marshal.ReleaseComObject(codedDomain)
         End If
@@ -189,12 +191,13 @@ Public Class SdeDb
 
     End Sub
     Friend Sub AbortEditOperation()
-        ' Only the operation is aborted. The flag is then cleared, so later StopEditing and
-        ' Dispose calls return without touching the session.
+        ' The operation is aborted and the session ended without saving. The flag is then cleared,
+        ' so later StopEditing and Dispose calls return, and StartEditing can open a new session.
         If Not m_EditState Then Return
 
         Dim edit As IWorkspaceEdit = featureWorkspace
         edit.AbortEditOperation()
+        edit.StopEditing(False)
         m_EditState = False
     End Sub
     Public Sub StopEditing(ByVal saveChanges As Boolean)
@@ -221,8 +224,8 @@ Public Class SdeDb
         Catch e As System.Runtime.InteropServices.COMException
             ' Only the two error codes tested below lead to a reconcile of the current version
             ' against its own name, followed by another try to stop. This repeats while a retry
-            ' fails with one of those codes. Any other COM error ends the loop and is not
-            ' rethrown.
+            ' fails with one of those codes. Any other COM error ends the loop and is rethrown,
+            ' the session still open.
             Dim reconcileTries As Integer = e.ErrorCode
             Do While (reconcileTries = -2147217147 OrElse _
                                     reconcileTries = -2147217137)
@@ -236,9 +239,9 @@ Public Class SdeDb
                     reconcileTries = ex.ErrorCode
                 End Try
             Loop
+            If reconcileTries <> 0 Then Throw
         End Try
-        ' Cleared after any COM error, even when the session did not stop. Other exceptions leave
-        ' the flag set.
+        ' Cleared once the session has stopped. An exception leaves the flag set.
         m_EditState = False
     End Sub
 

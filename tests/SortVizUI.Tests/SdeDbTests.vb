@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Geodatabase
 
@@ -20,8 +21,35 @@ Public Class SdeDbTests
         Assert.Equal("SDE.GIS.PARCELS", SdeDb.GetTableName("PARCELS", "GIS.", "SDE"))
     End Sub
 
+    ''' <summary>A dataset in a workspace whose edit session fails to stop with a COM error.</summary>
+    Private Class FailingWorkspace
+        Implements IDataset, IWorkspace, IFeatureWorkspace, IWorkspaceEdit
+        Public ReadOnly Property Name As String Implements IDataset.Name, IDataset.BrowseName, IWorkspace.PathName
+        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
+            Get
+                Return Me
+            End Get
+        End Property
+        Public Function OpenTable(ByVal name As String) As ITable Implements IFeatureWorkspace.OpenTable
+            Return Nothing
+        End Function
+        Public Function OpenFeatureClass(ByVal name As String) As IFeatureClass Implements IFeatureWorkspace.OpenFeatureClass
+            Return Nothing
+        End Function
+        Public Sub Operation() Implements IWorkspaceEdit.StartEditOperation, IWorkspaceEdit.StopEditOperation, IWorkspaceEdit.AbortEditOperation
+        End Sub
+        Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
+        End Sub
+        Public Sub StopEditing(ByVal saveEdits As Boolean) Implements IWorkspaceEdit.StopEditing
+            Throw New COMException("The edits could not be saved.")
+        End Sub
+        Public Function IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
+            Return True
+        End Function
+    End Class
+
     <Fact>
-    Public Sub A_saved_edit_is_written_back_and_an_aborted_one_leaves_the_rows_as_they_were()
+    Public Sub A_saved_edit_is_written_back_an_aborted_one_leaves_the_rows_as_they_were_and_a_failed_one_throws()
         Dim folder = CsvFolder("parcels", "name,area", "a,10", "b,20")
         Dim table As ITable = New Workspace(folder).OpenTable("parcels")
         Dim area = table.FindField("area")
@@ -41,9 +69,14 @@ Public Class SdeDbTests
         row2.Value(area) = 99
         row2.Store()
         db2.AbortEditOperation()
+        db2.StartEditing()
         db2.StopEditing(True)
         Assert.Equal(10.0, table.GetRow(1).Value(area))
         Assert.Equal("a,10", File.ReadAllLines(Path.Combine(folder, "parcels.csv"))(1))
+
+        Dim failing As New SdeDb(New FailingWorkspace())
+        failing.StartEditing()
+        Assert.Throws(Of COMException)(Sub() failing.StopEditing(True))
     End Sub
 
     <Fact>
@@ -63,6 +96,9 @@ Public Class SdeDbTests
             Assert.Equal({"R", "C", "I"}, Enumerable.Range(0, 3).Select(Function(i) CStr(zoning.Value(i))))
             Assert.Equal({"Residential", "Commercial", "Industrial"}, Enumerable.Range(0, 3).Select(Function(i) zoning.Name(i)))
             Assert.Null(db.GetCodedValueDomain("nosuch"))
+            ' A value with no code, asked for twice, and one of a missing domain give their own text.
+            Assert.Equal({"Commercial", "X", "X", "R"}, {db.GetDomainValue("zoning", "C"), db.GetDomainValue("zoning", "X"),
+                                                        db.GetDomainValue("zoning", "X"), db.GetDomainValue("nosuch", "R")})
         End Using
     End Sub
 
