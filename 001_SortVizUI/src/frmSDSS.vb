@@ -37,6 +37,7 @@ Public Class frmSDSS
             If Not fs Is Nothing Then
                 Dim formatter As Runtime.Serialization.IFormatter _
                     = New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                formatter.Binder = New DataSetBinder
                 Try
                     ClearForm()
                     Dim dsloaded As DataSet = DirectCast(formatter.Deserialize(fs), DataSet)
@@ -89,6 +90,10 @@ Public Class frmSDSS
 
         ' save setting to file
         Dim selectedLayer = CType(cboLayers.SelectedItem, cboItem)
+        If selectedLayer Is Nothing Then
+            common.MsgErr(My.Resources.labels.sMsgNoLayerSelected)
+            Exit Sub
+        End If
 
         dtSystem.Clear()
 
@@ -728,7 +733,12 @@ Public Class frmSDSS
                 Exit Sub
             End If
 
-            HelperFunctions.FillDataTable(dt, rowsInfoTable, pSelectionSet2)
+            Dim offset = HelperFunctions.FillDataTable(dt, rowsInfoTable, pSelectionSet2)
+
+            If offset > -1 Then
+                common.MsgErr(String.Format(My.Resources.labels.sMsgInvalidCellValueFound, offset))
+                Exit Sub
+            End If
 
             Dim statC As New StatisticalCalculations.Calculator
 

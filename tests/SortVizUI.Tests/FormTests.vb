@@ -163,7 +163,8 @@ Public Class FormTests
 
     <Fact>
     Public Sub AutoQ_writes_the_weights_of_the_used_criteria_into_the_grid()
-        Open("homes.csv")
+        File.WriteAllLines(Path.Combine(folder, "flats.csv"), {"name,price,area,saw,topsis", "A,80,50,,", "B,,100,,", "C,160,25,,"})
+        Open("homes.csv", "flats.csv")
         Assert.Equal({labels.sMsgParametersRequired}, Answering(Sub() form.cmdAutoQ.PerformClick()))
         AddCriterion("price", 0)
         AddCriterion("area", 1)
@@ -176,6 +177,13 @@ Public Class FormTests
         Dim q = share.Select(Function(g) CSng(Math.Round((1 - g) / share.Sum(Function(x) 1 - x), 3)))
         Assert.Equal(q, form.dtConfigParams.Rows.Cast(Of DataRow)().Select(Function(r) CSng(r("weight"))))
         Assert.StartsWith(labels.sAutoQConcordationPatern.Split("{"c)(0), Assert.Single(messages))
+
+        ' An empty cell stops AutoQ before any weight is written.
+        form.cboLayers.SelectedIndex = 1
+        AddCriterion("price", 0)
+        AddCriterion("area", 1)
+        Assert.Equal({labels.sMsgInvalidCellValueFound}, Answering(Sub() form.cmdAutoQ.PerformClick()))
+        Assert.Equal({0.0F, 0.0F}, form.dtConfigParams.Rows.Cast(Of DataRow)().Select(Function(r) CSng(r("weight"))))
     End Sub
 
     <Fact>
@@ -252,6 +260,29 @@ Public Class FormTests
         Assert.Equal(saved, form.dtConfigParams.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(",", r.ItemArray)))
         Assert.Equal(1.0, CDbl(form.txtWeigthSum.Text), 5)
     End Sub
+
+    <Fact>
+    Public Sub Save_without_a_layer_and_Load_of_a_file_that_holds_something_else_only_say_so()
+        Open()
+        Assert.Equal({labels.sMsgNoLayerSelected}, Answering(Sub() form.cmdSave.PerformClick()))
+
+        Using stream = File.Create(Path.Combine(folder, "other.sortviz"))
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New Marker())
+        End Using
+        Dim messages = Answering(Sub() form.cmdLoad.PerformClick(), Sub(dialog) Type(dialog, Path.Combine(folder, "other.sortviz")))
+        Assert.StartsWith(labels.sMsgReadError, Assert.Single(messages))
+        Assert.False(Marker.Made)
+    End Sub
+
+    ''' <summary>An object of a type that no configuration holds; it notes being made from a file.</summary>
+    <Serializable>
+    Private Class Marker
+        Friend Shared Made As Boolean
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Deserialized(ByVal context As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
 
     Private Class Comparer
         Implements IEqualityComparer(Of Double)
