@@ -52,7 +52,7 @@ Public NotInheritable Class Language
 
     Public Overrides ReadOnly Property Caption() As String
         Get
-            Return "Language_caption"
+            Return My.Resources.labels.ResourceManager.GetString("Language_caption")
         End Get
     End Property
 
@@ -119,7 +119,7 @@ Public NotInheritable Class SDSSMenu
 
     Public Overrides ReadOnly Property Caption() As String
         Get
-            Return "SDSSMenu_caption"
+            Return m_barCaption
         End Get
     End Property
 
@@ -136,6 +136,7 @@ Public NotInheritable Class SDSSMenu
         AddItem("{84a37df4-9f69-4b48-af40-73ba433f3630}")
         AddItem("{572a9226-a32d-476c-bb17-ab547e08e00f}")
         AddItem("{961a1dc2-5d90-42b6-8fa0-ab4a2c72e74c}")
+        DoLocaliseItem(My.Resources.labels.ResourceManager)
     End Sub
 
     Public Overloads Sub DoLocaliseItem(ByVal rm As System.Resources.ResourceManager)

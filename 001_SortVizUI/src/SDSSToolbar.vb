@@ -68,7 +68,7 @@ Public NotInheritable Class SDSSToolbar
 
     Public Overrides ReadOnly Property Caption() As String
         Get
-            Return "SDSSToolbar_caption"
+            Return My.Resources.labels.ResourceManager.GetString("SDSSToolbar_caption")
         End Get
     End Property
 

@@ -42,8 +42,11 @@ Public Module Host
         AddToMap(args)
         Dim toolbars As New List(Of Form)
         For Each key In ComponentCategories.Registered(NameOf(MxCommandBars))
-            Dim item = Create(key.Substring(key.LastIndexOf("\"c) + 1))
-            If item Is Nothing OrElse Not TypeOf item.Item Is BaseToolbar Then Continue For
+            ' Only the toolbars are made here: a menu is made when a bar that holds it is built.
+            Dim guid As New Guid(key.Substring(key.LastIndexOf("\"c) + 1))
+            If Not pluginTypes.Any(Function(t) t.GUID = guid AndAlso t.IsSubclassOf(GetType(BaseToolbar))) Then Continue For
+            Dim item = Create(guid.ToString())
+            If item Is Nothing Then Continue For
             Dim strip As New ToolStrip()
             AddItems(strip.Items, CType(item.Item, IMenuDef), False)
             Dim window As New Form With {.Width = 360, .Height = 80}

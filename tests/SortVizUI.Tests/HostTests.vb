@@ -50,10 +50,10 @@ Public Class HostTests
 
     <Fact>
     Public Sub The_toolbar_shows_the_disabled_command_and_the_menu_in_Lithuanian()
-        Assert.Equal({"Sprendimų parama", "", "SDSSMenu_caption"}, toolbar.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
+        Assert.Equal({"Sprendimų parama", "", "SDSS meniu"}, toolbar.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
         Assert.False(toolbar.Items(0).Enabled)
         Assert.IsType(Of ToolStripSeparator)(toolbar.Items(1))
-        Assert.Equal({"Language_caption", "Registracija", "Apie"}, CType(Menu(), ToolStripDropDownItem).DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
+        Assert.Equal({"Kalba", "Registracija", "Apie"}, CType(Menu(), ToolStripDropDownItem).DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
         Assert.Equal({"Lietuvių", "Anglų"}, CType(Menu(0), ToolStripDropDownItem).DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
     End Sub
 
