@@ -34,7 +34,7 @@ namespace StatisticalCalculations
                 bIsMin = Ranks[col_i].isMin;
                 // For a lower-is-better column this takes the column minimum, otherwise the
                 // maximum, so every normalised cell lands in (0, 1] with the best cell at 1.
-                dMinCell = (decimal)dtInputData.Compute(string.Format("{0}({1})", bIsMin ? "min" : "max", col.ColumnName), null);
+                dMinCell = (decimal)dtInputData.Compute(string.Format("{0}([{1}])", bIsMin ? "min" : "max", col.ColumnName), null);
 
                 Debug.WriteLine(col);
                 foreach (DataRow r in dtInputData.Rows)
@@ -54,8 +54,8 @@ namespace StatisticalCalculations
                 }
 
                 // The sum is read back after rounding, so it adds up the already rounded cells.
-                Ranks[col_i].tSum = (decimal)dtInputData.Compute(string.Format("sum({0})", col.ColumnName), null);
-                Ranks[col_i].tAvg = DefaultRound((decimal)dtInputData.Compute(string.Format("avg({0})", col.ColumnName), null));
+                Ranks[col_i].tSum = (decimal)dtInputData.Compute(string.Format("sum([{0}])", col.ColumnName), null);
+                Ranks[col_i].tAvg = DefaultRound((decimal)dtInputData.Compute(string.Format("avg([{0}])", col.ColumnName), null));
             }
 
             //calculate the mean of all column sums
