@@ -329,7 +329,6 @@ Namespace Geodatabase
         End Property
     End Class
 
-    ''' <summary>A folder of CSV tables, with one edit session and one edit operation at a time.</summary>
     ''' <summary>A coded value domain read from name.domain.csv: a header, then one code,description line a code.</summary>
     Public Class CodedValueDomain
         Implements IDomain, ICodedValueDomain
@@ -361,6 +360,7 @@ Namespace Geodatabase
         End Property
     End Class
 
+    ''' <summary>A folder of CSV tables, with one edit session and one edit operation at a time.</summary>
     Public Class Workspace
         Implements IWorkspace, IFeatureWorkspace, IWorkspaceEdit, IWorkspaceDomains
         Private ReadOnly folder As String
