@@ -178,7 +178,7 @@ namespace StatisticalCalculations
                     dr = dtCount.Rows[row_i];
                     // The weighted value goes back into the table, so the ideal points found below
                     // come from the weighted matrix.
-                    dr[col_i] = (decimal)(double)((double)(decimal)dr[col_i] / sum) * Ranks[col_i].q;
+                    dr[col_i] = (decimal)((double)(decimal)dr[col_i] / sum) * Ranks[col_i].q;
                 }
             }
 
