@@ -24,7 +24,7 @@ namespace StatisticalCalculations
         {
             DataColumn col = null;
             bool bIsMin = false;
-            decimal dMinCell = 0;
+            decimal dBestCell = 0;
 
             //Normalize the data
             int col_i = 0;
@@ -34,7 +34,7 @@ namespace StatisticalCalculations
                 bIsMin = Ranks[col_i].isMin;
                 // For a lower-is-better column this takes the column minimum, otherwise the
                 // maximum, so every normalised cell lands in (0, 1] with the best cell at 1.
-                dMinCell = (decimal)dtInputData.Compute(string.Format("{0}([{1}])", bIsMin ? "min" : "max", col.ColumnName), null);
+                dBestCell = (decimal)dtInputData.Compute(string.Format("{0}([{1}])", bIsMin ? "min" : "max", col.ColumnName), null);
 
                 Debug.WriteLine(col);
                 foreach (DataRow r in dtInputData.Rows)
@@ -43,11 +43,11 @@ namespace StatisticalCalculations
                     {
                         // Example: min 2 and cell 4 give 0.5. A zero cell throws
                         // DivideByZeroException.
-                        r[col] = DefaultRound(dMinCell / (decimal)r[col]); //lowest = lowest/origincell
+                        r[col] = DefaultRound(dBestCell / (decimal)r[col]); //lowest = lowest/origincell
                     }
                     else
                     {
-                        r[col] = DefaultRound((decimal)r[col] / dMinCell); //highest: origincell / highest
+                        r[col] = DefaultRound((decimal)r[col] / dBestCell); //highest: origincell / highest
                     }
 
                     Debug.WriteLine(r[col]);
