@@ -614,7 +614,6 @@ Public Class frmSDSS
     Private Sub dgvParams_DataError(ByVal sender As System.Object, _
                                     ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvParams.DataError
 
-        Dim errmsg = e.ToString
         ' Mono reads a combo box cell's shown name or label as its value and fails: the cell keeps the
         ' value it has and leaves the edit.
         If cboEditing IsNot Nothing AndAlso cboEditing.Visible Then dgvParams.CancelEdit()
