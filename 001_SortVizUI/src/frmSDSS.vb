@@ -392,17 +392,11 @@ Public Class frmSDSS
 
     Public Function CopyDataToTable(ByRef pTable As ITable, ByVal dt As DataTable, ByVal oidFieldIndex As Integer) As Boolean
 
-        Dim fieldSawIdx As Integer
-        Dim fieldTopIdx As Integer
-
         For Each row As DataRow In dt.Rows
             Dim tableRow As IRow = pTable.GetRow(CType(row(oidFieldIndex), Integer))
 
-            fieldSawIdx = SawFieldIdx
-            fieldTopIdx = TopFieldIdx
-
-            If fieldSawIdx > -1 Then tableRow.Value(fieldSawIdx) = row.Item("_saw_")
-            If fieldTopIdx > -1 Then tableRow.Value(fieldTopIdx) = row.Item("_top_")
+            If SawFieldIdx > -1 Then tableRow.Value(SawFieldIdx) = row.Item("_saw_")
+            If TopFieldIdx > -1 Then tableRow.Value(TopFieldIdx) = row.Item("_top_")
             tableRow.Store()
             If System.Runtime.InteropServices.Marshal.IsComObject(tableRow) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(tableRow)
         Next
